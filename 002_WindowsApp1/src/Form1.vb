@@ -265,6 +265,7 @@ Public Class Form1
         clsFile.Cancel = False
         clsFile.FileName = mfn
         Dim bRes = clsFile.CalcCheckSum()
+        Me.Invoke(New VoidDelegate(AddressOf CalcMd5sub), mfn)
 
     End Sub
 

@@ -152,11 +152,63 @@ namespace ACSvcLib
             m_ConnectionPointContainer = (System.Runtime.InteropServices.ComTypes.IConnectionPointContainer)pConnectionPointContainer;
         }
 
+        event _DACSvcEvents_ClientDoCmdEventHandler _DACSvcEvents_Event.ClientDoCmd
+        {
+            add { add_ClientDoCmd(value); }
+            remove { remove_ClientDoCmd(value); }
+        }
+
         public void Dispose()
         {
             Finalize();
             GC.SuppressFinalize(this);
         }
+
+        /// <summary>
+        /// Unadvises every sink still held and releases the connection point; no error gets out.
+        /// </summary>
+        public void Finalize()
+        {
+            lock (this)
+            {
+                try
+                {
+                    if (m_ConnectionPoint == null)
+                    {
+                        return;
+                    }
+                    foreach (_DACSvcEvents_SinkHelper sinkHelper in m_aEventSinkHelpers)
+                    {
+                        m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
+                    }
+                    Marshal.ReleaseComObject(m_ConnectionPoint);
+                }
+                catch (Exception)
+                {
+                }
+                finally
+                {
+                    m_ConnectionPoint = null;
+                    m_aEventSinkHelpers = null;
+                }
+            }
+        }
+    }
+    [ComEventInterface(typeof(_DACSvcEvents), typeof(_DACSvcEvents_EventProvider))]
+    [TypeLibType(TypeLibTypeFlags.FHidden)]
+    [ComVisible(false)]
+    public interface _DACSvcEvents_Event
+    {
+        event _DACSvcEvents_ClientDoCmdEventHandler ClientDoCmd;
+    }
+    /// <summary>
+    /// The control's coclass interface: callers create the control with new ACSvc().
+    /// </summary>
+    [ComImport]
+    [Guid("99F34C40-B8BD-4CED-B08E-1BB84F611F5B")]
+    [CoClass(typeof(ACSvcClass))]
+    public interface ACSvc : _DACSvc, _DACSvcEvents_Event
+    {
     }
     [ComImport]
     [ClassInterface(ClassInterfaceType.None)]
@@ -190,6 +242,8 @@ namespace ACSvcLib
         [DispId(4)]
         [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
         public virtual extern void EnVerbose(int En);
+
+        public virtual extern event _DACSvcEvents_ClientDoCmdEventHandler ClientDoCmd;
     }
     [ComImport]
     [Guid("99F34C40-B8BD-4CED-B08E-1BB84F611F5B")]

@@ -9,4 +9,14 @@ Module ModuleFile
     Friend gFileTypeNo As Integer
     Friend gFileTypeName() As String = {"镜像", "文件"}
     Friend gFileExtName As String = ".img"
+
+    ''' <summary>
+    ''' Sizes in bytes of the drive that holds disk: its total, the part in use and what is free.
+    ''' </summary>
+    Friend Sub GetDiskFreeSpace(ByVal disk As String, ByRef total As Long, ByRef used As Long, ByRef free As Long)
+        Dim drive As New IO.DriveInfo(IO.Path.GetPathRoot(IO.Path.GetFullPath(disk)))
+        total = drive.TotalSize
+        free = drive.AvailableFreeSpace
+        used = total - drive.TotalFreeSpace
+    End Sub
 End Module
