@@ -730,7 +730,7 @@ Public Class FormMes
             ReDim Preserve s(n)
 
             Dim inifn As String = System.IO.Directory.GetDirectoryRoot(My.Application.Info.DirectoryPath)
-            If Strings.Right(inifn, 1) <> "\" Then inifn += "\"
+            If Strings.Right(inifn, 1) <> IO.Path.DirectorySeparatorChar Then inifn += "\"
             inifn += "UpAutoIni\MesRec.ini"
             IO.File.WriteAllLines(inifn, s)
 
@@ -744,7 +744,7 @@ Public Class FormMes
     Public Function ReadMesRecIni() As Boolean
         Try
             Dim inifn As String = System.IO.Directory.GetDirectoryRoot(My.Application.Info.DirectoryPath)
-            If Strings.Right(inifn, 1) <> "\" Then inifn += "\"
+            If Strings.Right(inifn, 1) <> IO.Path.DirectorySeparatorChar Then inifn += "\"
             inifn += "UpAutoIni\MesRec.ini"
 
             Dim s(0) As String

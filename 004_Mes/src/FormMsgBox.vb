@@ -49,7 +49,7 @@ Public Class FormMsgBox
         Me.TopMost = False
         mOk = True
         mInfo = ""
-        Me.Hide()
+        Me.Close()
 
     End Sub
 
@@ -59,7 +59,7 @@ Public Class FormMsgBox
     Private Sub ButtonCancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ButtonCancel.Click
         Me.TopMost = False
         mInfo = ""
-        Me.Hide()
+        Me.Close()
     End Sub
 
 End Class

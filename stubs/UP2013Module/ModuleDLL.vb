@@ -63,7 +63,7 @@ Public Module ModuleDLL
         Dim fn As String = MesIniFile()
         Dim lines() As String = {}
         If IO.File.Exists(fn) Then lines = IO.File.ReadAllLines(fn)
-        Dim boxed As Object = New gMesStructure
+        Dim boxed As ValueType = New gMesStructure
         For Each f As Reflection.FieldInfo In GetType(gMesStructure).GetFields()
             Dim value As String = ""
             For Each line As String In lines

@@ -33,12 +33,9 @@ Friend Class DialogAnswer
                 If FileName IsNot Nothing AndAlso c.GetType() Is GetType(ComboBox) AndAlso CType(c, ComboBox).DropDownStyle = ComboBoxStyle.DropDown Then c.Text = FileName
             Next
             Dim word As String = mButtons.Dequeue()
-            For Each c As Control In controls
-                If TypeOf c Is Button AndAlso c.Enabled AndAlso c.Text.Replace(" ", "").Replace("&", "").Contains(word) Then
-                    CType(c, Button).PerformClick()
-                    Exit For
-                End If
-            Next
+            Dim button As Control = controls.Find(Function(c) TypeOf c Is Button AndAlso c.Enabled AndAlso c.Text.Replace(" ", "").Replace("&", "").Contains(word))
+            ' A dialog without that button is closed, so that the test fails rather than waits.
+            If button Is Nothing Then f.Close() Else CType(button, Button).PerformClick()
             Exit For
         Next
     End Sub
