@@ -89,7 +89,7 @@ Public Class FormMesTests
         frm.ButtonCancel.PerformClick()
         Assert.False(frm.Ok)
         Assert.False(File.Exists(MesRecIni))
-        Dim saved As ModuleDLL.gMesStructure
+        Dim saved As New ModuleDLL.gMesStructure
         ModuleDLL.ReadMesIni(saved)
         Assert.Equal("U1", saved.Uid)
 
