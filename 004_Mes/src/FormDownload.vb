@@ -142,6 +142,7 @@ Public Class FormDownload
             ' This size is the expected total for both the free-space check and the progress
             ' percentage. ContentLength is -1 when the server sends no length.
             mWebImageSize = wp.ContentLength
+            wp.Close()
             If Not CheckDiskFreeSpace(mImageFileSave, mWebImageSize) Then
                 Me.Close()
                 Return False

@@ -597,6 +597,7 @@ Public Class FormMes
             Dim hResponse As System.Net.HttpWebResponse = hRequest.GetResponse()
             Dim responseStream As New System.IO.StreamReader(hResponse.GetResponseStream())
             Dim depHtml As String = responseStream.ReadToEnd()
+            hResponse.Close()
             Return depHtml
         Catch ex As Exception
 

@@ -35,29 +35,32 @@ Public Module MesServer
 
     Private Sub Serve(ByVal listener As HttpListener)
         Do While listener.IsListening
-            Dim ctx As HttpListenerContext
             Try
-                ctx = listener.GetContext()
+                Dim ctx As HttpListenerContext = listener.GetContext()
+                Threading.ThreadPool.QueueUserWorkItem(Sub() Reply(ctx))
             Catch ex As HttpListenerException
                 Exit Do
             End Try
-            Dim body() As Byte
-            Dim path As String = ctx.Request.Url.AbsolutePath
-            If path.StartsWith("/files/") Then
-                Dim fn As String = IO.Path.Combine(mData, "files", IO.Path.GetFileName(path))
-                If IO.File.Exists(fn) Then
-                    body = IO.File.ReadAllBytes(fn)
-                Else
-                    ctx.Response.StatusCode = 404
-                    body = {}
-                End If
-            Else
-                body = Text.Encoding.UTF8.GetBytes(Answer(ctx.Request.QueryString))
-            End If
-            ctx.Response.ContentLength64 = body.Length
-            ctx.Response.OutputStream.Write(body, 0, body.Length)
-            ctx.Response.Close()
         Loop
+    End Sub
+
+    Private Sub Reply(ByVal ctx As HttpListenerContext)
+        Dim body() As Byte
+        Dim path As String = ctx.Request.Url.AbsolutePath
+        If path.StartsWith("/files/") Then
+            Dim fn As String = IO.Path.Combine(mData, "files", IO.Path.GetFileName(path))
+            If IO.File.Exists(fn) Then
+                body = IO.File.ReadAllBytes(fn)
+            Else
+                ctx.Response.StatusCode = 404
+                body = {}
+            End If
+        Else
+            body = Text.Encoding.UTF8.GetBytes(Answer(ctx.Request.QueryString))
+        End If
+        ctx.Response.ContentLength64 = body.Length
+        ctx.Response.OutputStream.Write(body, 0, body.Length)
+        ctx.Response.Close()
     End Sub
 
     Private Function Rows(ByVal name As String) As List(Of String())

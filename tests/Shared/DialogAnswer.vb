@@ -25,6 +25,8 @@ Friend Class DialogAnswer
         For Each f As Form In Application.OpenForms
             If Not f.Modal OrElse Not f.Visible OrElse mButtons.Count = 0 Then Continue For
             Dim controls As List(Of Control) = AllControls(f)
+            ' A progress window without buttons is left to finish by itself.
+            If Not controls.Exists(Function(c) TypeOf c Is Button) Then Continue For
             ' Mono's MessageBox draws its text itself and keeps it in this field.
             Dim text As Reflection.FieldInfo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
             If text IsNot Nothing Then Said.Add(CStr(text.GetValue(f)))
