@@ -98,4 +98,100 @@ Public Class MesJobsTests
         End Using
         Assert.False(other.Ok)
     End Sub
+
+    <Fact>
+    Public Sub DownloadFetchesTheFileAndSkipsACachedCopyWithTheSameMd5()
+        Dim frm As FormMes = Opened()
+        Using answer As New DialogAnswer("确定", "确定", "确定")
+            frm.ckDonwloadBinFile.Checked = True
+            frm.ButtonDownload.PerformClick()
+            Assert.Equal("下载文件完成", answer.Said(2))
+        End Using
+        Assert.True(frm.Ok)
+        Assert.Equal({"fw_demo//.img", "6"}, {frm.Mes.FwFile, CStr(frm.Mes.MesMode)})
+        File.SetLastWriteTime(Cached, #1/1/2020#)
+
+        frm = Opened()
+        Using answer As New DialogAnswer("确定", "确定", "确定")
+            frm.ButtonDownload.PerformClick()
+            Assert.Contains("无需重新下载", answer.Said(1))
+            Assert.Contains("启用了【缓存镜像到本地】", answer.Said(2))
+        End Using
+        Assert.True(frm.Ok)
+        Assert.Equal(#1/1/2020#, File.GetLastWriteTime(Cached))
+        Assert.Equal({"fw_demo", "4"}, {frm.Mes.FwFile, CStr(frm.Mes.MesMode)})
+    End Sub
+
+    <Fact>
+    Public Sub DownloadRefusesAServedFileWhoseMd5IsNotTheMess()
+        Dim frm As FormMes = Opened()
+        frm.ComboBoxWo.Text = "W1003"
+        frm.txtDid.Text = "D1003"
+        Using answer As New DialogAnswer("确定", "确定")
+            frm.ButtonDownload.PerformClick()
+            Assert.Contains("发现MD5不匹配", answer.Said(1))
+            Assert.Contains("MES定义的MD5：0123456789ABCDEF0123456789ABCDEF", answer.Said(1))
+        End Using
+        Assert.False(frm.Ok)
+        Assert.Equal("", frm.Mes.FwFile)
+    End Sub
+
+    ''' <summary>Saves a checked work order W1001 of 5 pieces, as 验证物料 leaves it.</summary>
+    Private Shared Sub SaveCheckedOrder()
+        ModuleDLL.SaveMesIni(New ModuleDLL.gMesStructure With {.Url = Url, .Uid = "10000001", .Wo = "W1001", .Did = "D1001", .Station = "Burn001", .OkQty = 5, .FwFile = "fw_demo", .FwPath = "http://127.0.0.1:18091/files\", .Md5 = "C7CECC80B6E30590D31402AF8003894A"})
+    End Sub
+
+    ''' <summary>Prints with OKQTY typed as 3 of 5: an OK label for 3 and an NG label for 2.</summary>
+    Private Function PrintThreeOfFive() As String
+        SaveCheckedOrder()
+        Dim frm As FormMes = Opened()
+        frm.txtOkQty.Text = "3"
+        Using answer As New DialogAnswer("确定", "确定", "确定", "OK", "OK")
+            frm.ButtonPrint.PerformClick()
+            Assert.Contains("当前不良品数量(NGQTY)：2", answer.Said(0))
+            Assert.Contains("物料旧号(DID)：D1001", answer.Said(2))
+        End Using
+        Assert.True(frm.Mes.PrintPass)
+        Return frm.Mes.PrintDid
+    End Function
+
+    <Fact>
+    Public Sub PrintSendsTheFilledLabelsToThePrinterAndLogsThem()
+        Dim lot As String = PrintThreeOfFive()
+        Assert.Matches("^D1001-\d{3}$", lot)
+        Assert.Equal("^XA^CI28^FO40,30^A0N,36,36^FDOK " & lot & "^FS^FO40,80^A0N,28,28^FDWO W1001 QTY 3^FS^FO40,120^BCN,60,Y,N,N^FD" & lot & "^FS^XZ" &
+                     "^XA^CI28^FO40,30^A0N,36,36^FDNG " & lot & "NG^FS^FO40,80^A0N,28,28^FDWO W1001 QTY 2^FS^FO40,120^BCN,60,Y,N,N^FD" & lot & "NG^FS^XZ", File.ReadAllText(Printed))
+        Assert.EndsWith("||&DID=D1001&WO=W1001&Station=Burn001&FwFile=fw_demo&CheckSum=&MD5=C7CECC80B6E30590D31402AF8003894A&OkQTY=3&NgQTY=2", File.ReadAllLines(Path.Combine(Root, "UpAutoIni", "MesPrints.ini")).Single())
+        Assert.EndsWith("&OkQTY=3&NgQTY=2", File.ReadAllLines(Path.Combine(Root, "UpAutoIni", "MesStaWork.ini")).Single())
+    End Sub
+
+    <Fact>
+    Public Sub ReprintAsksAgainForTheLoggedOrderOrTheWorkOrdersCounts()
+        Dim lot As String = PrintThreeOfFive()
+        File.Delete(Printed)
+
+        Dim frm As FormMes = Opened()
+        frm.TabControl1.SelectedTab = frm.TabPageMes
+        Using answer As New DialogAnswer("确定")
+            frm.ButtonReprint.PerformClick()
+            Assert.Contains("请先扫码获取补打标签的物料号(DID)", answer.Said.Single())
+        End Using
+        frm.txtDidReprint.Text = "D1001"
+        Using answer As New DialogAnswer("确定", "确定", "确定", "OK", "OK")
+            frm.ButtonReprint.PerformClick()
+            Assert.Contains("这是一次补打标签操作。", answer.Said(2))
+        End Using
+        Assert.Equal(2, File.ReadAllText(Printed).Split({"^FDOK " & lot & "^FS"}, StringSplitOptions.None).Length)
+
+        frm = Opened()
+        frm.TabControl1.SelectedTab = frm.TabPageMes
+        frm.txtDidReprint.Text = "D1001"
+        frm.RadioButtonReprint0.Checked = True
+        Using answer As New DialogAnswer("确定", "确定", "确定", "OK", "OK")
+            frm.ButtonReprint.PerformClick()
+            Assert.Contains("当前良品数量(OKQTY)：3", answer.Said(0))
+            Assert.DoesNotContain("物料新号(DID)：" & lot & " ", answer.Said(2))
+        End Using
+        Assert.True(frm.Mes.PrintPass)
+    End Sub
 End Class
