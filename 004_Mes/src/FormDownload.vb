@@ -334,12 +334,12 @@ Public Class FormDownload
             End If
 
             TopMost = False
-            Me.Hide()
+            Me.Close()
 
         Catch ex As Exception
             MsgOk(ex.ToString)
             TopMost = False
-            Me.Hide()
+            Me.Close()
 
         End Try
 

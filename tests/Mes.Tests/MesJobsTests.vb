@@ -133,6 +133,7 @@ Public Class MesJobsTests
             Assert.Contains("MES定义的MD5：0123456789ABCDEF0123456789ABCDEF", answer.Said(1))
         End Using
         Assert.False(frm.Ok)
+        Assert.True(frm.Enabled)
         Assert.Equal("", frm.Mes.FwFile)
     End Sub
 
