@@ -38,15 +38,8 @@ Public Class FormMesTests
         ModuleDLL.SaveMesIni(m)
     End Sub
 
-    ''' <summary>Opens FormMes as the example host does: eMMC device, counts 3 and 5 good.</summary>
     Private Function Opened() As FormMes
-        mForm = New FormMes
-        mForm.Dev = New ModuleDLL.gDeviceStructure With {.types = "EMMC"}
-        mForm.Sta = New ModuleDLL.gStatsStructure With {.Ok = {3, 5}, .Ng = {0, 1}}
-        mForm.Language = "Chinese"
-        mForm.Show()
-        Assert.True(WaitFor(Function() mForm.lbFwFile.Text.Contains("*")))
-        Application.DoEvents()
+        mForm = ShowFormMes()
         Return mForm
     End Function
 
@@ -180,3 +173,17 @@ Public Class FormMesTests
     End Sub
 
 End Class
+
+Friend Module FormMesHost
+    ''' <summary>Shows FormMes as the example host does: eMMC device, counts 3 and 5 good, 0 and 1 failed.</summary>
+    Friend Function ShowFormMes() As FormMes
+        Dim frm As New FormMes
+        frm.Dev = New ModuleDLL.gDeviceStructure With {.types = "EMMC"}
+        frm.Sta = New ModuleDLL.gStatsStructure With {.Ok = {3, 5}, .Ng = {0, 1}}
+        frm.Language = "Chinese"
+        frm.Show()
+        Assert.True(WaitFor(Function() frm.lbFwFile.Text.Contains("*")))
+        Application.DoEvents()
+        Return frm
+    End Function
+End Module

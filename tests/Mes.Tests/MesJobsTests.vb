@@ -38,10 +38,7 @@ Public Class MesJobsTests
 
     ''' <summary>Opens FormMes with 3 and 5 good pieces and types the user's password.</summary>
     Private Function Opened(Optional ByVal uid As String = "10000001", Optional ByVal pwd As String = "eng123") As FormMes
-        mForm = New FormMes With {.Dev = New ModuleDLL.gDeviceStructure With {.types = "EMMC"}}
-        mForm.Sta = New ModuleDLL.gStatsStructure With {.Ok = {3, 5}, .Ng = {0, 1}}
-        mForm.Show()
-        Assert.True(WaitFor(Function() mForm.lbFwFile.Text.Contains("*")))
+        mForm = ShowFormMes()
         mForm.ComboBoxUid.Text = uid
         mForm.txtPwd.Text = pwd
         mForm.txtDid.Text = "D1001"
