@@ -160,14 +160,20 @@ namespace ACSvcLib
 
         public void Dispose()
         {
-            Finalize();
+            Cleanup();
             GC.SuppressFinalize(this);
+        }
+
+        ~_DACSvcEvents_EventProvider()
+        {
+            Cleanup();
         }
 
         /// <summary>
         /// Unadvises every sink still held and releases the connection point; no error gets out.
+        /// Dispose runs it, or the finalizer when the provider was never disposed.
         /// </summary>
-        public void Finalize()
+        private void Cleanup()
         {
             lock (this)
             {
