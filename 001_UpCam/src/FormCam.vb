@@ -6,8 +6,8 @@ Public Class FormCam
     Private Sub SaveCamIni()
         ' Order is height, width, top, left, and must match ReadCamIni.
         Dim iC(3) As Integer
-        iC(0) = CInt(tstbCamHeigth.Text)
-        iC(1) = CInt(tstbCamWidth.Text)
+        iC(0) = picHeight
+        iC(1) = picWidth
         iC(2) = Me.Top
         iC(3) = Me.Left
         Call SaveIni("Cam", iC)

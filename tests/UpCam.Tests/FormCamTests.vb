@@ -86,6 +86,15 @@ Public Class FormCamTests
 
     <Fact>
     Public Sub CloseSavesWhatTheNextStartReads()
+        ' 关闭 saves the frame as drawn, also while a box holds no number.
+        Using frm As UpCam.FormCam = Started()
+            frm.tstbCamWidth.Text = "200"
+            frm.tstbCamHeigth.Text = ""
+            GetType(UpCam.FormCam).GetMethod("SaveCamIni", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(frm, Nothing)
+            Dim saved() As Integer = Nothing
+            Assert.True(frm.ReadIni("Cam", saved))
+            Assert.Equal({128, 200}, saved.Take(2))
+        End Using
         Using frm As New UpCam.FormCam
             Assert.True(frm.SaveIni("Cam", {1, 2, 3, 4}))
             Dim back() As Integer = Nothing
