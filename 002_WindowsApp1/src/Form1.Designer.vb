@@ -109,7 +109,7 @@ Partial Class Form1
         '
         'TimerProgOnce
         '
-        Me.TimerProgOnce.Interval = 1000
+        Me.TimerProgOnce.Interval = 100
         '
         'BackgroundWorker1
         '

@@ -39,11 +39,10 @@ Public Class Form1
 
         If Not IO.File.Exists(fn) Then Return False
 
-        Dim fs As New FileStream(fn, FileMode.Open, FileAccess.Read)
-        Dim produce As New MD5CryptoServiceProvider
-        Dim hash As Byte() = produce.ComputeHash(fs)
-        fs.Close()
-        fs = Nothing
+        Dim hash As Byte()
+        Using fs As New FileStream(fn, FileMode.Open, FileAccess.Read), produce As New MD5CryptoServiceProvider
+            hash = produce.ComputeHash(fs)
+        End Using
 
         Dim getOcx As String
         Dim str As String = ""
@@ -79,6 +78,7 @@ Public Class Form1
 
     Private Sub ButtonCalcMd5_Click(sender As Object, e As EventArgs) Handles ButtonCalcMd5.Click
 
+        If mBusy Then Exit Sub
         Dim fn As String
 
         fn = ComboBoxFileName.Text
@@ -152,8 +152,9 @@ Public Class Form1
     Public Event Report(Reports As Object)
     Dim mTime As Single
     Private Sub clsFile_Report(rep As Object) Handles clsFile.ReportFile
-        ' ReportProgress requires WorkerReportsProgress, which the designer sets to True.
-        BackgroundWorker1.ReportProgress(1, rep)
+        ' ReportProgress requires WorkerReportsProgress, which the designer sets to True. ClassFile
+        ' reports on the worker thread, so the report is handed to the window's thread.
+        Me.Invoke(New Action(Of Integer, Object)(AddressOf BackgroundWorker1.ReportProgress), 1, rep)
     End Sub
 
     Private Sub TimerProgOnce_Tick(sender As Object, e As EventArgs) Handles TimerProgOnce.Tick

@@ -53,10 +53,15 @@ Public Class Form1Tests
 
     <Fact>
     Public Sub ComputeShowsTheUppercaseMd5AndFillsTheBar()
+        Dim reportThreads As New List(Of Integer)
+        AddHandler mForm.BackgroundWorker1.ProgressChanged, Sub() reportThreads.Add(Threading.Thread.CurrentThread.ManagedThreadId)
         mForm.ComboBoxFileName.Text = mFile
         mForm.ButtonCalcMd5.PerformClick()
         Assert.True(WaitFor(Function() mForm.TextBoxMd5Value.Text <> ""))
         Assert.Equal(HelloMd5, mForm.TextBoxMd5Value.Text)
+        ' The worker's reports reach the window on its own thread.
+        Dim ui As Integer = Threading.Thread.CurrentThread.ManagedThreadId
+        Assert.Equal({ui, ui}, reportThreads)
         Assert.Equal(100, mForm.ProgressBar1.Value)
         Assert.False(mForm.TimerProgOnce.Enabled)
     End Sub
