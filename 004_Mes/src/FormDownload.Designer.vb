@@ -58,6 +58,10 @@ Partial Class FormDownload
         Me.LabelProg.Text = "8.8%"
         Me.LabelProg.TextAlign = System.Drawing.ContentAlignment.TopRight
         '
+        'Timer1
+        '
+        Me.Timer1.Interval = 500
+        '
         'FormDownload
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 12.0!)

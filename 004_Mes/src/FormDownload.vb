@@ -143,8 +143,9 @@ Public Class FormDownload
             ' percentage. ContentLength is -1 when the server sends no length.
             mWebImageSize = wp.ContentLength
             wp.Close()
-            If Not CheckDiskFreeSpace(mImageFileSave, mWebImageSize) Then
-                Me.Close()
+            ' This runs on the download thread; the question and the close belong to the form's thread.
+            If Not CBool(Me.Invoke(New Func(Of String, Long, Boolean)(AddressOf CheckDiskFreeSpace), mImageFileSave, mWebImageSize)) Then
+                Me.Invoke(New MyInvoke(AddressOf Close))
                 Return False
             End If
 
@@ -167,14 +168,17 @@ Public Class FormDownload
             Me.BeginInvoke(myInvoke)
             Return True
         Catch ex As Exception
-            TopMost = False
             Dim msg As String = "无法下载" & gFileTypeName(gFileTypeNo) & "(EDH000)! 请联系MES工程师核对服务器文件与相关配置。" & vbNewLine &
                                 gFileTypeName(gFileTypeNo) & "地址：" & mFwPath & vbNewLine &
                                 gFileTypeName(gFileTypeNo) & "名称：" & mFwFile & vbNewLine &
                                 "from：" & mImageFileWeb & vbNewLine &
                                 "save：" & mImageFileSave
-            MsgOk(msg & vbNewLine & errMesg & vbNewLine & ex.ToString)
-            Me.Close()
+            ' The message and the close run on the form's thread.
+            Me.Invoke(New MyInvoke(Sub()
+                                       TopMost = False
+                                       MsgOk(msg & vbNewLine & errMesg & vbNewLine & ex.ToString)
+                                       Me.Close()
+                                   End Sub))
             Return False
         End Try
 
@@ -268,10 +272,13 @@ Public Class FormDownload
 
             downSave = fi.Length
             ' Progress is local length over remote size. For example, 300 MB of 1200 MB gives
-            ' 25.0%. It is capped at 100 because ProgressBar1.Value accepts only 0 to 100.
+            ' 25.0%. It is kept within 0 to 100, which is all ProgressBar1.Value accepts; a size of -1
+            ' (none sent) or 0 gives a negative value or none, shown as 0.
             Dim progre As Single = CSng(downSave / mWebImageSize * 100)
             If progre > 100 Then
                 progre = 100
+            ElseIf Not (progre >= 0) Then
+                progre = 0
             End If
 
             LabelProg.Text = Format(progre, "0.0") & "%"
@@ -353,13 +360,13 @@ Public Class FormDownload
             If Not File.Exists(fn) Then
                 Return False
             End If
-            Dim fs As System.IO.FileStream = New System.IO.FileStream(fn, System.IO.FileMode.Open, System.IO.FileAccess.Read)
+            Dim retVal As Byte()
+            Using fs As System.IO.FileStream = New System.IO.FileStream(fn, System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
-            Dim md5 As System.Security.Cryptography.MD5CryptoServiceProvider = New System.Security.Cryptography.MD5CryptoServiceProvider()
-            Dim retVal As Byte() = md5.ComputeHash(fs)
+                Dim md5 As System.Security.Cryptography.MD5CryptoServiceProvider = New System.Security.Cryptography.MD5CryptoServiceProvider()
+                retVal = md5.ComputeHash(fs)
 
-            fs.Close()
-            fs = Nothing
+            End Using
 
             Dim sb As String = ""
             Dim s As String

@@ -121,7 +121,8 @@ Public Class FormMes
         Try
             Dim pwdStr As String
             pwdStr = txtPwd.Text
-            CalcMd5(pwdStr, mMes.Pwd)
+            ' DisplayIni shows the saved hash; only a typed password is hashed.
+            If pwdStr <> mMes.Pwd Then CalcMd5(pwdStr, mMes.Pwd)
             mMes.Uid = ComboBoxUid.Text
             mMes.Wo = ComboBoxWo.Text
             mMes.Did = txtDid.Text
@@ -146,6 +147,8 @@ Public Class FormMes
     Private Sub DisplayIni()
         Try
             Dim i As Integer
+            ComboBoxUid.Items.Clear()
+            ComboBoxWo.Items.Clear()
             For i = 0 To 19
                 If mUID(i) <> "" Then ComboBoxUid.Items.Add(mUID(i))
             Next i
@@ -447,7 +450,7 @@ Public Class FormMes
                             FirstStr = s(0)
                             FindKeyVale(FirstStr, key, val)
                         End If
-                        ngStr = Split(s(1), ";")(0)
+                        ngStr = s(1)
                     Else
                         ngStr = ""
                     End If
@@ -600,7 +603,7 @@ Public Class FormMes
             hResponse.Close()
             Return depHtml
         Catch ex As Exception
-
+            Throw
         End Try
         Return ""
     End Function
@@ -944,7 +947,6 @@ Public Class FormMes
                     Else
                         mMes.MesMode = 4
                     End If
-                    Done()
                 Else
                     mMes.Md5 = ""
                     mMes.FwPath = ""
@@ -953,7 +955,7 @@ Public Class FormMes
                     mMes.DownloadPass = False
                 End If
                 DisplayIni()
-                Done()
+                If mMes.DownloadPass Then Done()
                 mBusy = False
                 Exit Sub
             Else
@@ -1066,7 +1068,7 @@ Public Class FormMes
         Dim b As Boolean
         b = False
         Dim iTmp As Integer
-        iTmp = CInt(txtOkQty.Text)
+        Integer.TryParse(txtOkQty.Text, iTmp)
         If iTmp > 0 And okCount <> iTmp Then
             okCount = iTmp
             b = True
@@ -1157,7 +1159,7 @@ Public Class FormMes
                 Dim b As Boolean
                 b = False
                 Dim iTmp As Integer
-                iTmp = CInt(txtOkQty.Text)
+                Integer.TryParse(txtOkQty.Text, iTmp)
                 If iTmp > 0 And OkCount <> iTmp Then
                     OkCount = iTmp
                     b = True
@@ -1485,11 +1487,11 @@ Public Class FormMes
             pd.PrinterSettings = New System.Drawing.Printing.PrinterSettings
 
             If pd.ShowDialog = DialogResult.OK Then
-                ClassRawPrinterHelper.SendStringToPrinter(pd.PrinterSettings.PrinterName, zpl)
+                Print = ClassRawPrinterHelper.SendStringToPrinter(pd.PrinterSettings.PrinterName, zpl)
             End If
 
             System.Threading.Thread.Sleep(200)   '不加延迟，导致被覆盖
-            Return True
+            Return Print
         Catch ex As Exception
             MsgOk("向斑马打印机申请打印时发生错误 " & vbCrLf & "请排查PC的打印驱动等 ")
             SaveMesLog("向斑马打印机申请打印时发生错误!请排查PC的打印驱动等")
@@ -1554,6 +1556,7 @@ Public Class FormMes
     Private Sub Label5_DoubleClick(sender As Object, e As EventArgs) Handles Label5.DoubleClick
         Dim dstfn As String = System.IO.Directory.GetDirectoryRoot(My.Application.Info.DirectoryPath) & "UpAutoIni\MesPrints.ini"
         Dim mTextdat As String = ""
+        If Not IO.File.Exists(dstfn) Then Exit Sub
         mTextdat = My.Computer.FileSystem.ReadAllText(dstfn)
         Dim appstring As String = "c:\Program Files\Notepad++\notepad++.exe"
         If Not IO.File.Exists(appstring) Then
@@ -2008,12 +2011,11 @@ Public Class FormMes
     End Sub
     Private Sub myComboxBox_SelectionChanged(sender As Object, e As EventArgs)
         myCb = DirectCast(sender, ComboBox)
-        txtQty.Text = myCb.SelectedItem.ToString
 
     End Sub
 
     Private Sub ToolStripMenuItemDeleteThisItem_Click(sender As Object, e As EventArgs) Handles ToolStripMenuItemDeleteThisItem.Click
-        MsgBox(myCb.SelectedItem().ToString)
+        If myCb IsNot Nothing AndAlso myCb.SelectedItem IsNot Nothing Then MsgBox(myCb.SelectedItem().ToString)
     End Sub
 
 End Class

@@ -131,7 +131,7 @@ Public Module MesServer
         Return "OKDID:" & mLots(key) & ";OKQTY:" & q("OkQTY") & ";NGDID:" & ngDid & ";NGQTY:" & q("NgQTY") & ";WO:" & q("WO") &
             ";CheckSum:" & q("CheckSum") & ";FWFile:" & q("FWFile") &
             ";OKContent:" & IO.File.ReadAllText(IO.Path.Combine(mData, "OKContent.zpl")).Trim &
-            ";NGContent:" & IO.File.ReadAllText(IO.Path.Combine(mData, "NGContent.zpl")).Trim & ";"
+            ";NGContent:" & IO.File.ReadAllText(IO.Path.Combine(mData, "NGContent.zpl")).Trim
     End Function
 
 End Module

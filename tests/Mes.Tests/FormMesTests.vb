@@ -97,6 +97,12 @@ Public Class FormMesTests
         Dim rec() As String = File.ReadAllLines(MesRecIni)
         Assert.Equal({"MesRecIni=Ver1.0", "UID0=U2"}, rec.Take(2))
         Assert.Contains("Wo0=W2", rec)
+
+        ' The saved password is shown as its hash, and OK keeps it.
+        frm = Opened()
+        frm.ButtonOk.PerformClick()
+        ModuleDLL.ReadMesIni(saved)
+        Assert.Equal("5EBE2294ECD0E0F08EAB7690D2A6EE69", saved.Pwd)
     End Sub
 
     <Fact>

@@ -1,3 +1,4 @@
+Imports System.Collections.Generic
 Imports System.IO
 Imports Mes
 Imports UP2013Module
@@ -33,7 +34,7 @@ Public Class MesJobsTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        mForm.Dispose()
+        If mForm IsNot Nothing Then mForm.Dispose()
     End Sub
 
     ''' <summary>Opens FormMes with 3 and 5 good pieces and types the user's password.</summary>
@@ -94,6 +95,19 @@ Public Class MesJobsTests
             Assert.Contains("(ERM02)", answer.Said(1))
         End Using
         Assert.False(other.Ok)
+
+        ' An order whose image fails its MD5 check leaves the dialog open and the saved image as it was.
+        Dim failed As FormMes = Opened()
+        failed.ComboBoxWo.Text = "W1003"
+        failed.txtDid.Text = "D1003"
+        Using answer As New DialogAnswer("确定", "确定", "确定")
+            failed.ButtonCheckDid.PerformClick()
+            Assert.Contains("发现MD5不匹配", answer.Said(2))
+        End Using
+        Assert.False(failed.Ok)
+        Assert.True(failed.Visible)
+        ModuleDLL.ReadMesIni(saved)
+        Assert.Equal("C7CECC80B6E30590D31402AF8003894A", saved.Md5)
     End Sub
 
     <Fact>
@@ -120,8 +134,19 @@ Public Class MesJobsTests
     End Sub
 
     <Fact>
-    Public Sub DownloadRefusesAServedFileWhoseMd5IsNotTheMess()
+    Public Sub DownloadReportsAMissingFileAndRefusesOneWhoseMd5IsNotTheMess()
         Dim frm As FormMes = Opened()
+        frm.ComboBoxWo.Text = "W1002"
+        frm.txtDid.Text = "D1002"
+        Using answer As New DialogAnswer("确定", "确定")
+            frm.ButtonDownload.PerformClick()
+            Assert.Contains("无法下载镜像(EDH000)", answer.Said(1))
+            Assert.Equal(0, answer.OffThread)
+        End Using
+        Assert.False(frm.Ok)
+        Assert.True(frm.Enabled)
+
+        frm = Opened()
         frm.ComboBoxWo.Text = "W1003"
         frm.txtDid.Text = "D1003"
         Using answer As New DialogAnswer("确定", "确定")
@@ -132,6 +157,48 @@ Public Class MesJobsTests
         Assert.False(frm.Ok)
         Assert.True(frm.Enabled)
         Assert.Equal("", frm.Mes.FwFile)
+    End Sub
+
+    <Fact>
+    Public Sub DownloadFromAServerThatSendsNoLengthShowsProgressAndEnds()
+        Dim body(65535 + 1024) As Byte
+        Dim listener As New Net.HttpListener
+        listener.Prefixes.Add("http://127.0.0.1:18092/")
+        listener.Start()
+        ' Both requests, the size check and the download, get the body in two parts, a pause between.
+        Dim server As New Threading.Thread(Sub()
+                                               For i As Integer = 1 To 2
+                                                   Dim ctx As Net.HttpListenerContext = listener.GetContext()
+                                                   ctx.Response.SendChunked = True
+                                                   Try
+                                                       ctx.Response.OutputStream.Write(body, 0, 65536)
+                                                       ctx.Response.OutputStream.Flush()
+                                                       Threading.Thread.Sleep(1500)
+                                                       ctx.Response.OutputStream.Write(body, 65536, body.Length - 65536)
+                                                       ctx.Response.Close()
+                                                   Catch ex As Exception
+                                                       ' The size check closes its response unread.
+                                                   End Try
+                                               Next
+                                           End Sub) With {.IsBackground = True}
+        server.Start()
+        Dim errors As New List(Of Exception)
+        Dim onError As Threading.ThreadExceptionEventHandler = Sub(s, e) errors.Add(e.Exception)
+        AddHandler Application.ThreadException, onError
+        Using md5 As Security.Cryptography.MD5 = Security.Cryptography.MD5.Create(), frm As New FormDownload
+            frm.FwPath = "http://127.0.0.1:18092/"
+            frm.FwFile = "nolength"
+            frm.Md5 = BitConverter.ToString(md5.ComputeHash(body)).Replace("-", "")
+            Using answer As New DialogAnswer("确定")
+                frm.ShowDialog()
+                Assert.EndsWith("完成", answer.Said.Single())
+            End Using
+            Assert.True(frm.Ok)
+            Assert.Equal("100%", frm.LabelProg.Text)
+        End Using
+        RemoveHandler Application.ThreadException, onError
+        listener.Stop()
+        Assert.Empty(errors)
     End Sub
 
     ''' <summary>Saves a checked work order W1001 of 5 pieces, as 验证物料 leaves it.</summary>
@@ -158,9 +225,20 @@ Public Class MesJobsTests
         Dim lot As String = PrintThreeOfFive()
         Assert.Matches("^D1001-\d{3}$", lot)
         Assert.Equal("^XA^CI28^FO40,30^A0N,36,36^FDOK " & lot & "^FS^FO40,80^A0N,28,28^FDWO W1001 QTY 3^FS^FO40,120^BCN,60,Y,N,N^FD" & lot & "^FS^XZ" &
-                     "^XA^CI28^FO40,30^A0N,36,36^FDNG " & lot & "NG^FS^FO40,80^A0N,28,28^FDWO W1001 QTY 2^FS^FO40,120^BCN,60,Y,N,N^FD" & lot & "NG^FS^XZ", File.ReadAllText(Printed))
+                     "^XA^CI28^FO40,30^A0N,36,36^FDNG " & lot & "NG^FS^FO40,80^A0N,28,28^FDWO W1001; QTY 2^FS^FO40,120^BCN,60,Y,N,N^FD" & lot & "NG^FS^XZ", File.ReadAllText(Printed))
         Assert.EndsWith("||&DID=D1001&WO=W1001&Station=Burn001&FwFile=fw_demo&CheckSum=&MD5=C7CECC80B6E30590D31402AF8003894A&OkQTY=3&NgQTY=2", File.ReadAllLines(Path.Combine(Root, "UpAutoIni", "MesPrints.ini")).Single())
         Assert.EndsWith("&OkQTY=3&NgQTY=2", File.ReadAllLines(Path.Combine(Root, "UpAutoIni", "MesStaWork.ini")).Single())
+
+        ' With the OKQTY box empty the counts are used; a cancelled print dialog prints nothing.
+        File.Delete(Printed)
+        Dim frm As FormMes = Opened()
+        frm.txtOkQty.Text = ""
+        Using answer As New DialogAnswer("确定", "确定", "确定", "Cancel")
+            frm.ButtonPrint.PerformClick()
+            Assert.Contains("当前良品数量(OKQTY)：5", answer.Said(0))
+        End Using
+        Assert.False(frm.Mes.PrintPass)
+        Assert.False(File.Exists(Printed))
     End Sub
 
     <Fact>

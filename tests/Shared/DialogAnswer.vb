@@ -13,6 +13,8 @@ Friend Class DialogAnswer
     Public FileName As String
     ''' <summary>What each answered dialog said, in order.</summary>
     Public ReadOnly Said As New List(Of String)
+    ''' <summary>How many of them another thread than the test's opened.</summary>
+    Public OffThread As Integer
 
     Public Sub New(ParamArray buttons() As String)
         For Each b As String In buttons
@@ -30,6 +32,7 @@ Friend Class DialogAnswer
             ' Mono's MessageBox draws its text itself and keeps it in this field.
             Dim text As Reflection.FieldInfo = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
             If text IsNot Nothing Then Said.Add(CStr(text.GetValue(f)))
+            If f.InvokeRequired Then OffThread += 1
             For Each c As Control In controls
                 If TypeOf c Is Label AndAlso c.Text <> "" Then Said.Add(c.Text)
                 If FileName IsNot Nothing AndAlso c.GetType() Is GetType(ComboBox) AndAlso CType(c, ComboBox).DropDownStyle = ComboBoxStyle.DropDown Then c.Text = FileName
