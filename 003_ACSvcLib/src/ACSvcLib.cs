@@ -28,7 +28,6 @@ namespace ACSvcLib
             if (m_ClientDoCmdDelegate != null)
             {
                 m_ClientDoCmdDelegate(strCmd, ref pvarCmdData, ref pRespCode, ref pvarRespData);
-                return;
             }
         }
 
@@ -55,32 +54,14 @@ namespace ACSvcLib
 
         /// <summary>
         /// Runs lazily on the first add, and again after the last sink is removed. It looks up the
-        /// connection point for the IID held in these bytes.
+        /// connection point for the IID of _DACSvcEvents.
         /// </summary>
         private void Init()
         {
             System.Runtime.InteropServices.ComTypes.IConnectionPoint ppCP = null;
-            Guid riid = new Guid(new byte[]
-            {
-                148,
-                86,
-                17,
-                173,
-                182,
-                193,
-                133,
-                67,
-                152,
-                10,
-                143,
-                135,
-                143,
-                39,
-                245,
-                72
-            });
+            Guid riid = typeof(_DACSvcEvents).GUID;
             m_ConnectionPointContainer.FindConnectionPoint(ref riid, out ppCP);
-            m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint)ppCP;
+            m_ConnectionPoint = ppCP;
             m_aEventSinkHelpers = new System.Collections.ArrayList();
         }
 
@@ -122,7 +103,7 @@ namespace ACSvcLib
                         do
                         {
                             _DACSvcEvents_SinkHelper sinkHelper = (_DACSvcEvents_SinkHelper)m_aEventSinkHelpers[i];
-                            if (sinkHelper.m_ClientDoCmdDelegate != null && (sinkHelper.m_ClientDoCmdDelegate.Equals(handler) ? true : false))
+                            if (sinkHelper.m_ClientDoCmdDelegate != null && sinkHelper.m_ClientDoCmdDelegate.Equals(handler))
                             {
                                 m_aEventSinkHelpers.RemoveAt(i);
                                 m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
