@@ -40,18 +40,18 @@ Public Class Form1
         If Not IO.File.Exists(fn) Then Return False
 
         Dim hash As Byte()
-        Using fs As New FileStream(fn, FileMode.Open, FileAccess.Read), produce As New MD5CryptoServiceProvider
-            hash = produce.ComputeHash(fs)
+        Using fs As New FileStream(fn, FileMode.Open, FileAccess.Read), md5 As New MD5CryptoServiceProvider
+            hash = md5.ComputeHash(fs)
         End Using
 
-        Dim getOcx As String
+        Dim hexByte As String
         Dim str As String = ""
         ' Each byte becomes two hex digits, for example 10 gives "A" padded to "0A", so the
         ' 16-byte MD5 yields 32 characters.
         For i As Integer = 0 To hash.Length - 1
-            getOcx = hash(i).ToString("X")
-            If getOcx.Length = 1 Then getOcx = "0" & getOcx
-            str += getOcx
+            hexByte = hash(i).ToString("X")
+            If hexByte.Length = 1 Then hexByte = "0" & hexByte
+            str += hexByte
         Next
 
         ' Lowercasing only affects the hex letters A to F.
@@ -169,10 +169,7 @@ Public Class Form1
     ''' It sets control properties, so it has to run on the UI thread. It also stops the timer and
     ''' zeroes mTime for the next run.
     ''' </summary>
-    Private Sub CalcMd5sub(rep As String)
-
-        Dim fn As String
-        fn = rep
+    Private Sub CalcMd5sub(fn As String)
 
         Dim sum As String = ""
         Dim bRes As Boolean = CalcMd5(fn, CheckBoxLCase.Checked, sum)
@@ -228,14 +225,14 @@ Public Class Form1
     Private Sub ComboBoxFileName_DragDrop(sender As Object, e As DragEventArgs) Handles ComboBoxFileName.DragDrop
 
         Dim arr As Array
-        Dim i As String
+        Dim fn As String
 
         arr = e.Data.GetData(DataFormats.FileDrop)
 
         ' Every dropped file is added to the list, and the last one ends up selected.
-        For Each i In arr
-            ComboBoxFileName.Items.Add(i)
-            ComboBoxFileName.Text = i
+        For Each fn In arr
+            ComboBoxFileName.Items.Add(fn)
+            ComboBoxFileName.Text = fn
             ComboBoxFileName.SelectionStart = ComboBoxFileName.Text.Length
         Next
 
@@ -265,7 +262,7 @@ Public Class Form1
 
         clsFile.Cancel = False
         clsFile.FileName = mfn
-        Dim bRes = clsFile.CalcCheckSum()
+        clsFile.CalcCheckSum()
         Me.Invoke(New VoidDelegate(AddressOf CalcMd5sub), mfn)
 
     End Sub
