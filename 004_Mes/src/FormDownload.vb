@@ -393,7 +393,7 @@ Public Class FormDownload
     Private frmMsg As New FormMsgBox
     Private Function MsgOk(ByVal info As String, Optional ByVal title As String = "") As Boolean
 
-        frmMsg.Title = Lang("MES 警告", "MES Warning") & title & " (V3.2.09.26)"
+        frmMsg.Title = Lang("MES 警告", "MES Warning") & title & " (" & gcAppVersion & ")"
         frmMsg.Info = info
         frmMsg.CancelVisible = False
         ' MsgOk logs before showing the dialog. Msg logs afterwards so the entry can include the
@@ -405,7 +405,7 @@ Public Class FormDownload
 
     End Function
     Private Function Msg(ByVal info As String) As Boolean
-        frmMsg.Title = Lang("MES 警告", "MES Warning") & " (V3.2.09.26)"
+        frmMsg.Title = Lang("MES 警告", "MES Warning") & " (" & gcAppVersion & ")"
         frmMsg.Info = info
         frmMsg.CancelVisible = True
 

@@ -609,7 +609,7 @@ Public Class FormMes
     End Function
 
     Private Function MsgOk(ByVal info As String, Optional ByVal title As String = "") As Boolean
-        frmMsg.Title = Lang("MES 警告", "MES Warning") & title & " (V3.2.09.26)"
+        frmMsg.Title = Lang("MES 警告", "MES Warning") & title & " (" & gcAppVersion & ")"
         frmMsg.Info = info
         frmMsg.CancelVisible = False
         ReportSaveLog(Lang("MES 警告信息：", "MES Warning: ") & info, True, False)
@@ -618,7 +618,7 @@ Public Class FormMes
     End Function
 
     Private Function Msg(ByVal info As String) As Boolean
-        frmMsg.Title = Lang("MES 警告", "MES Warning") & " (V3.2.09.26)"
+        frmMsg.Title = Lang("MES 警告", "MES Warning") & " (" & gcAppVersion & ")"
         frmMsg.Info = info
         frmMsg.CancelVisible = True
         frmMsg.ShowDialog()
