@@ -230,7 +230,6 @@ Public Class FormDownload
             Dim used As Int64
             Dim free As Int64
             Call GetDiskFreeSpace(disk, total, used, free)
-            Dim res As Int64 = used - free
             ' 5 * 2 ^ 30 is 5,368,709,120 bytes (5 GB). The first branch warns when the disk is
             ' already below that. The second warns when the download would take it below. For
             ' example, 6 GB free and a 1.5 GB file leaves 4.5 GB, which warns.
@@ -307,9 +306,6 @@ Public Class FormDownload
             Timer1.Enabled = False
 
             '比较下载文件的MD5
-            Dim downSave As Long = 0
-            Dim downFrom As Long = 0
-
             Dim newMd5Save As String = ""
             ' If the hash cannot be computed, mOk stays False. The user's choice in this dialog
             ' does not change the outcome.

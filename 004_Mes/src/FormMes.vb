@@ -807,18 +807,16 @@ Public Class FormMes
     End Function
     'Verify disk partition free space is enough
     Private Function CheckDiskFreeSpace(ByVal fnSaveTo As String, ByVal fnFromSize As Long) As Boolean
-        Dim hidden1 As Long, netcopy1 As Long, netfree1 As Long
+        Dim total As Long, used As Long, free As Long
         Dim s As String
         s = ""
         Try
             Dim disk As String = Strings.Left(fnSaveTo, 3)
-            Dim nCluster As Long
-            GetDiskFreeSpace(disk, hidden1, netcopy1, netfree1)
-            nCluster = netcopy1 - netfree1
-            If netfree1 < 5L * 1024 * 1024 * 1024 Then
-                s = "检测到磁盘分区 " & disk & "可用空间(" & Format(netfree1 / 1024 / 1024, "###,###,##0.00") & " MB)，少于5GB。" & vbCrLf
-            ElseIf netfree1 - fnFromSize < 5L * 1024 * 1024 * 1024 Then
-                s = "检测到磁盘分区 " & disk & "可用空间(" & Format(netfree1 / 1024 / 1024, "###,###,##0.00") & " MB)，缓存" & gFileTypeName(gFileTypeNo) & "后少于5GB。" & vbCrLf
+            GetDiskFreeSpace(disk, total, used, free)
+            If free < 5L * 1024 * 1024 * 1024 Then
+                s = "检测到磁盘分区 " & disk & "可用空间(" & Format(free / 1024 / 1024, "###,###,##0.00") & " MB)，少于5GB。" & vbCrLf
+            ElseIf free - fnFromSize < 5L * 1024 * 1024 * 1024 Then
+                s = "检测到磁盘分区 " & disk & "可用空间(" & Format(free / 1024 / 1024, "###,###,##0.00") & " MB)，缓存" & gFileTypeName(gFileTypeNo) & "后少于5GB。" & vbCrLf
             End If
             If s <> "" Then
                 s += "如果缓存当前" & gFileTypeName(gFileTypeNo) & "(" & Format(fnFromSize / 1024 / 1024, "###,###,##0.00") & " MB)，将可能对操作系统有影响。" & vbCrLf & vbCrLf
