@@ -1630,12 +1630,12 @@ Public Class FormMes
     Private Sub ButtonStatsOkCid_Click(sender As Object, e As EventArgs) Handles ButtonStatsOkCid.Click
         If mBusy Then Exit Sub
         mBusy = True
-        Dim OkCidCount As Integer, DisCidCount As Integer, RepentCidCount As Integer
+        Dim OkCidCount As Integer, DisCidCount As Integer, RepetCidCount As Integer
         Dim OKCid(0) As String, DisCid(0) As String, RepetCid(0) As String
         Dim cidFilename As String = ""
         Dim cidLogCount As Integer = 0
 
-        If CalcOKCidCount(OkCidCount, DisCidCount, RepentCidCount, OKCid, DisCid, RepetCid, cidFilename, cidLogCount) = False Then
+        If CalcOKCidCount(OkCidCount, DisCidCount, RepetCidCount, OKCid, DisCid, RepetCid, cidFilename, cidLogCount) = False Then
             mBusy = False
             Return
         End If
@@ -1684,7 +1684,7 @@ Public Class FormMes
 
             ' save
             SaveLogCid(fn & " OKQTY=" & OkCidCount.ToString, OKCid)
-            If RepentCidCount > 0 Then
+            If RepetCidCount > 0 Then
                 SaveLogCid(fn & " REPET=" & RepetCid.Length.ToString, RepetCid)
             End If
 
@@ -1711,13 +1711,13 @@ Public Class FormMes
 
         Dim c, l As Integer
         Dim lns As Integer
-        Dim e As String = ""
+        Dim cid As String = ""
         ReDim okCid(0)
         ReDim repetCid(0)
         Dim tlines() As String
         Dim tvals() As String
-        Dim z1 As New ArrayList
-        Dim z2 As New ArrayList
+        Dim massCids As New ArrayList
+        Dim disCids As New ArrayList
         For c = 0 To 1
             If cidLog(c) = "" Then
                 Continue For
@@ -1729,32 +1729,32 @@ Public Class FormMes
             For l = 0 To tlines.Length - 1
 
                 tvals = Split(tlines(l), ",")
-                e = tvals(tvals.Length - 1).Trim
+                cid = tvals(tvals.Length - 1).Trim
                 If InStr(tlines(l), ",MassProgram,") > 0 Then
-                    z1.Add(e)
+                    massCids.Add(cid)
                 ElseIf InStr(tlines(l), ",ReCalcSta,") > 0 Then
-                    z2.Add(e)
+                    disCids.Add(cid)
                 End If
             Next l
 
         Next c
 
 
-        disCidCount = z2.Count
-        If z1.Count > 0 Then
+        disCidCount = disCids.Count
+        If massCids.Count > 0 Then
 
-            Dim z3 As New ArrayList
-            Dim z4 As New ArrayList
-            For l = z1.Count - 1 To 0 Step -1
-                e = z1(l).ToString
-                If z3.Contains(e) Then
-                    If z4.Contains(e) Then
+            Dim uniqueCids As New ArrayList
+            Dim repetCids As New ArrayList
+            For l = massCids.Count - 1 To 0 Step -1
+                cid = massCids(l).ToString
+                If uniqueCids.Contains(cid) Then
+                    If repetCids.Contains(cid) Then
 
                     Else
-                        z4.Add(e)
+                        repetCids.Add(cid)
                     End If
                 Else
-                    z3.Add(e)
+                    uniqueCids.Add(cid)
                 End If
             Next l
 
@@ -1763,26 +1763,26 @@ Public Class FormMes
                 lns = disCidCount - 1
                 ReDim disCid(lns)
                 For l = 0 To lns
-                    disCid(l) = z2(l).ToString
+                    disCid(l) = disCids(l).ToString
                 Next l
             End If
 
-            If z4.Count > 0 Then
-                repetCidCount = z4.Count
+            If repetCids.Count > 0 Then
+                repetCidCount = repetCids.Count
                 lns = repetCidCount - 1
                 ReDim repetCid(lns)
                 For l = 0 To lns
-                    repetCid(l) = z4(l).ToString
+                    repetCid(l) = repetCids(l).ToString
                 Next l
             End If
 
-            If z3.Count > 0 Then
+            If uniqueCids.Count > 0 Then
 
-                okcidCount = z3.Count
+                okcidCount = uniqueCids.Count
                 lns = okcidCount - 1
                 ReDim okCid(lns)
                 For l = 0 To lns
-                    okCid(lns - l) = z3(l).ToString
+                    okCid(lns - l) = uniqueCids(l).ToString
                 Next l
                 Return True
             End If
@@ -1934,7 +1934,6 @@ Public Class FormMes
     End Function
 
     Private Function SaveLogCid(ByVal s As String, ByVal valcid() As String) As Boolean
-        Dim ms1 As Integer = My.Computer.Clock.TickCount
         Dim d As String = Now.Year.ToString & "-" & Now.Month.ToString & "-" & Now.Day.ToString
         Dim dir As String = System.IO.Directory.GetDirectoryRoot(My.Application.Info.DirectoryPath) & "Up848ProLog\"
         If Not IO.Directory.Exists(dir) Then System.IO.Directory.CreateDirectory(dir)
@@ -1942,9 +1941,8 @@ Public Class FormMes
         Dim logFn As String
         logFn = dir & "Up848ProLog " & s & " " & d & ".log"
 
-        Dim binHead(0), bin(0) As Byte
+        Dim bin(0) As Byte
         Dim binHeadStr As String = ""
-        Dim c2 As Integer = 0
         Dim k As Integer, t As String
 
         For k = 0 To valcid.Length - 1
