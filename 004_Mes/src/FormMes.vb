@@ -317,9 +317,7 @@ Public Class FormMes
                         k = Mid(c, i + 2, j - i - 2)
                         s = FindKey(k, z)
                         If s <> "" Then
-                            Dim dat As String = ""
-                            dat = Replace(c, "<" & k & ">", s)
-                            c = dat
+                            c = Replace(c, "<" & k & ">", s)
                         End If
                         b = j
                         Exit For
@@ -1063,13 +1061,10 @@ Public Class FormMes
             ngCount = 0
         End If
 
-        Dim b As Boolean
-        b = False
         Dim iTmp As Integer
         Integer.TryParse(txtOkQty.Text, iTmp)
         If iTmp > 0 And okCount <> iTmp Then
             okCount = iTmp
-            b = True
         End If
 
         If okCount >= mMes.OkQty Then
@@ -1154,13 +1149,10 @@ Public Class FormMes
             End If
             OkCount = 1
             If mPrintOk <= 0 Then
-                Dim b As Boolean
-                b = False
                 Dim iTmp As Integer
                 Integer.TryParse(txtOkQty.Text, iTmp)
                 If iTmp > 0 And OkCount <> iTmp Then
                     OkCount = iTmp
-                    b = True
                 End If
                 ngCount = mMes.OkQty - OkCount
             End If
