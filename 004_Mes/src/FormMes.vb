@@ -504,19 +504,19 @@ Public Class FormMes
 
     Private Function CalcMd5(ByVal pwdStr As String, ByRef md5value As String) As Boolean
         Dim i As Integer
-        Dim char1 As String
+        Dim hexByte As String
 
-        Dim unicodeData() As Byte = System.Text.Encoding.Default.GetBytes(pwdStr)
+        Dim pwdData() As Byte = System.Text.Encoding.Default.GetBytes(pwdStr)
         Dim md5CSP As New System.Security.Cryptography.MD5CryptoServiceProvider()
-        Dim dat() As Byte = md5CSP.ComputeHash(unicodeData)
+        Dim dat() As Byte = md5CSP.ComputeHash(pwdData)
 
         md5value = ""
         For i = 0 To dat.Length - 1
-            char1 = dat(i).ToString("X")
-            If char1.Length = 1 Then
-                char1 = "0" & char1
+            hexByte = dat(i).ToString("X")
+            If hexByte.Length = 1 Then
+                hexByte = "0" & hexByte
             End If
-            md5value += char1
+            md5value += hexByte
         Next
 
         Return True
@@ -1974,17 +1974,17 @@ Public Class FormMes
 
     Private Function CalcMd5(ByVal dat() As Byte, ByRef md5s As String) As Boolean
         Dim i As Integer
-        Dim char1 As String
+        Dim hexByte As String
 
         md5s = ""
         Dim md5CSP As New System.Security.Cryptography.MD5CryptoServiceProvider()
         Dim dat2() As Byte = md5CSP.ComputeHash(dat)
         For i = 0 To dat2.Length - 1
-            char1 = dat2(i).ToString("X")
-            If char1.Length = 1 Then
-                char1 = "0" & char1
+            hexByte = dat2(i).ToString("X")
+            If hexByte.Length = 1 Then
+                hexByte = "0" & hexByte
             End If
-            md5s += char1
+            md5s += hexByte
         Next
 
         Return True
